@@ -205,10 +205,10 @@ Public Class Cl_Lightning_Ctrl
 
     Public Function OpenComPort(ByRef i_comm_name As String, ByVal i_silent_mode As Boolean) As Boolean
         If m_comm_port Is Nothing Then m_comm_port = New SerialPort
-        ' Any port already open is closed first, so the same object can be pointed at another port
-        ' name.
+        ' Any connection already open is ended first, its protocol reader included, so the same
+        ' object can be pointed at another port name.
         If m_comm_port.IsOpen Then
-            m_comm_port.Close()
+            Disconnect()
         End If
 
         ' Raises the Windows timer resolution to 1 ms so the 1 to 50 ms sleeps used while polling
