@@ -43,6 +43,8 @@ Public Class cl_base_prot_lm
         ''' match the start of the reply, e.g. "S*01" matches "SA01FF".
         ''' </summary>
         Public Function MatchWaitString(ByVal i_reply As String) As Boolean
+            ' A slot that waits for nothing, such as a free one, is not signalled.
+            If wait_text.Count = 0 Then Return False
             Dim i As Integer
             For i = 0 To wait_text.Count - 1
                 Dim tmp_str As String = CType(wait_text(i), String)
