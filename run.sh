@@ -7,6 +7,8 @@
 # LMSIM_ARGS chooses the simulated devices (stubs/lmsim/Program.vb), e.g. LMSIM_ARGS="12F=2.1 --pot 30".
 set -euo pipefail
 cd "$(dirname "$0")"
+# the window needs an X display: Xvfb where there is none
+if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a -s "-screen 0 1024x900x24" bash run.sh "$@"; fi
 mkdir -p stubs/bin
 gcc -shared -fPIC -O2 -o stubs/bin/libwinmm.so stubs/native/winmm.c
 gcc -shared -fPIC -O2 -o stubs/bin/libptyserial.so stubs/native/ptyserial.c -ldl
@@ -14,12 +16,6 @@ dotnet build -nologo -v q -clp:ErrorsOnly Lightning.slnx
 
 export LD_LIBRARY_PATH="$PWD/stubs/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 export LD_PRELOAD="$PWD/stubs/bin/libptyserial.so"
-if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :97 -screen 0 1024x900x24 >/dev/null 2>&1 &
-  trap "kill $!" EXIT
-  export DISPLAY=:97
-  sleep 1
-fi
 
 with_devices() {
   coproc SIM { exec mono stubs/lmsim/bin/Debug/net48/lmsim.exe ${LMSIM_ARGS:-}; }
