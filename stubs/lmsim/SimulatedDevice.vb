@@ -7,7 +7,7 @@
 '    the model's variables, then an empty line.
 '  - SETVAR <KEY> <value>: stores the value and echoes "KEY=value". A value outside the range is
 '    stored at the limit and echoed with "(=min)" or "(=max)" appended.
-'  - setting IOUT_PULSE_PCT also answers "min pulse voltage will be: <volts>", by this rule: the
+'  - setting IOUT_PULSE_PCT first answers "min pulse voltage will be: <volts>", by this rule: the
 '    buffer voltage less the drop of the pulse current over 0.5 ohm,
 '    (VOUT_MV - IOUT_MAX_PULSE_MA * IOUT_PULSE_PCT / 100 * 0.5) / 1000 V, and at least 0.
 '  - DEFAULTS: restores the model's defaults and answers "defaults restored".
@@ -171,11 +171,12 @@ Public Class SimulatedDevice
             tag = "(=max)"
         End If
         m_values(i_name) = i_value
-        SetVariable = i_name & "=" & i_value & tag & vbCrLf
+        SetVariable = ""
         If i_name = "IOUT_PULSE_PCT" Then
             Dim volts As Double = (m_values("VOUT_MV") - m_values("IOUT_MAX_PULSE_MA") * i_value / 100 * 0.5) / 1000
-            SetVariable &= "min pulse voltage will be: " & Math.Max(volts, 0).ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            SetVariable = "min pulse voltage will be: " & Math.Max(volts, 0).ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
         End If
+        SetVariable &= i_name & "=" & i_value & tag & vbCrLf
     End Function
 
     ''' <summary>
