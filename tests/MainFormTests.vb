@@ -252,6 +252,9 @@ Public Class MainFormTests
         Pump()
         Assert.False(controller.connected)
         Assert.True(form.IsDisposed)
+        ' nothing is left that would keep the program running
+        Dim diags = CType(GetType(Cl_Lightning_Ctrl).GetField("thread_diags", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(controller), Threading.Thread)
+        Assert.False(diags.IsAlive)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
