@@ -36,9 +36,16 @@ Public Class MainFormTests
         Loop While DateTime.Now < until
     End Sub
 
-    Private Sub UserClick(ByVal i_control As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(i_control, {EventArgs.Empty})
+    ''' <summary>
+    ''' Raises a control's event the way its own input handling does (OnClick, OnKeyDown, ...).
+    ''' </summary>
+    Private Sub UserEvent(ByVal i_control As Control, ByVal i_on_event As String, ByVal i_args As EventArgs)
+        GetType(Control).GetMethod(i_on_event, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(i_control, {i_args})
         Pump()
+    End Sub
+
+    Private Sub UserClick(ByVal i_control As Control)
+        UserEvent(i_control, "OnClick", EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -46,8 +53,7 @@ Public Class MainFormTests
     ''' </summary>
     Private Sub Type(ByVal i_field As LabelText, ByVal i_text As String)
         i_field.Textbox.Text = i_text
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(i_field.Textbox, {New KeyEventArgs(Keys.Enter)})
-        Pump()
+        UserEvent(i_field.Textbox, "OnKeyDown", New KeyEventArgs(Keys.Enter))
     End Sub
 
     Private Function ItemOf(ByVal i_device As SimulatedDevice) As String
@@ -84,9 +90,7 @@ Public Class MainFormTests
         Assert.Equal(form.lb_devices.Items(0), form.tb_current_device.Text)
 
         form.lb_devices.SelectedIndex = 1
-        GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance) _
-            .Invoke(form.lb_devices, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
-        Pump()
+        UserEvent(form.lb_devices, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
         Assert.Equal(form.lb_devices.Items(1), form.tb_current_device.Text)
         Assert.Equal("Connected; ok", form.TB_device_Status.Text)
         Assert.Equal(form.lb_devices.Items(1).ToString().Split(":"c)(0), Lm().m_comm_port.PortName)
