@@ -41,9 +41,10 @@ Public Class IniFileIoTests
         Dim ini As New ClIniFileIo
         ini.CreateFile(m_path, "product A", "2.0")
         ini.FinishCreateFile()
-        Assert.False(ini.OpenFile(m_path, "product B", "1.0.0"))
-        Assert.False(ini.OpenFile(m_path, "product A", "2.0"))
-        Assert.True(ini.OpenFile(m_path, "product A", "1.0.0"))
+        Assert.False(ini.OpenFile(m_path, "product B", "2.0"))
+        Assert.True(ini.OpenFile(m_path, "product A", "2.0"))
+        Assert.False(ini.OpenFile(m_path, "product A", "1.0.0"))
+        Assert.True(ini.OpenFile(m_path, "product A"))
         Assert.False(ini.OpenFile(m_path & ".missing"))
     End Sub
 
@@ -72,7 +73,9 @@ Public Class IniFileIoTests
 
     <Fact>
     Public Sub KeyIsSearchedOnlyInItsOwnSection()
-        Dim ini = WriteIni("[a]" & vbLf & "x=1" & vbLf & "[b]" & vbLf & "y=2" & vbLf & "[c]" & vbLf)
+        Dim ini = WriteIni("title=[draft" & vbLf & "[a]" & vbLf & "x=1" & vbLf & "[b]" & vbLf & "y=2" & vbLf & "[c]" & vbLf)
+        Assert.Equal("1", ini.GetKeyString("a", "x"))
+        Assert.True(ini.SectionExists("c", False))
         Assert.Null(ini.GetKeyString("a", "y"))
         Assert.Equal("2", ini.GetKeyString("b", "y"))
         Assert.Null(ini.GetKeyString("c", "y"))

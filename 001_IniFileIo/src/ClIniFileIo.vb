@@ -15,11 +15,11 @@ Public Class ClIniFileIo
         Else
             Return False
         End If
-        ' The product and version are checked only when a product is given; each check reopens the
-        ' file through GetKeyString.
+        ' The product and version are checked only when a product is given, the version only when
+        ' one is given too; each check reopens the file through GetKeyString.
         If Not i_product Is vbNullString Then
             If Not i_product.Equals(GetKeyString("Ini file details", "product")) Then Return False
-            If Not i_version.Equals(GetKeyString("Ini file details", "ini version")) Then Return False
+            If Not i_version Is vbNullString AndAlso Not i_version.Equals(GetKeyString("Ini file details", "ini version")) Then Return False
         End If
         Return True
     End Function
@@ -38,7 +38,7 @@ Public Class ClIniFileIo
         ' This header section comes first so OpenFile can check product and version on the file.
         AddChapter("Ini file details")
         AddKeyString("product", i_product)
-        AddKeyString("ini version", "1.0.0")
+        AddKeyString("ini version", i_version)
         Return True
     End Function
     Public Function FinishCreateFile() As Boolean
@@ -186,10 +186,10 @@ Public Class ClIniFileIo
             str = Me.m_ini_file.ReadLine()
             str = str.ToUpper()
             str = str.ToUpper()
-            ' A line counts as a header if it holds "[" anywhere; the name is the text between the
-            ' first "[" and the first "]", compared in upper case.
+            ' A line counts as a header if it holds "[" anywhere with a "]" after it; the name is the
+            ' text between the first "[" and the first "]", compared in upper case.
             section_begin_index = str.IndexOf("[")
-            If section_begin_index <> -1 Then
+            If section_begin_index <> -1 AndAlso str.IndexOf("]") > section_begin_index Then
                 section_begin_index = section_begin_index + 1
                 section_end_index = str.ToUpper.IndexOf("]")
                 section_len = section_end_index - section_begin_index
@@ -254,7 +254,7 @@ Public Class ClIniFileIo
             str = str.ToUpper()
             str = str.ToUpper()
             section_begin_index = str.IndexOf("[")
-            If section_begin_index <> -1 Then
+            If section_begin_index <> -1 AndAlso str.IndexOf("]") > section_begin_index Then
                 section_begin_index = section_begin_index + 1
                 section_end_index = str.ToUpper.IndexOf("]")
                 section_len = section_end_index - section_begin_index
