@@ -172,11 +172,15 @@ Public Class Class_UnitConversion
         If Not (M_UnitResolution = 0) Then
             ' Resolution is in stored units and is applied after clamping. For example, with a
             ' resolution of 10, 2537 has remainder 7 > 5 and becomes 2540, while 2533 becomes
-            ' 2530.
+            ' 2530, and -2537 becomes -2540. A step up past the high limit goes back down.
             Dim div As Double = numeric_value Mod M_UnitResolution
             If div > M_UnitResolution / 2 Then
                 'round up
                 numeric_value += M_UnitResolution - div
+                If numeric_value > i_limit_high Then numeric_value -= M_UnitResolution
+            ElseIf div < -M_UnitResolution / 2 Then
+                'negative value: round away from zero
+                numeric_value -= M_UnitResolution + div
             Else
                 'round down
                 numeric_value -= div

@@ -135,10 +135,10 @@ Public Class LabelText
       Return Textbox.Text
     End Get
     Set(ByVal Value As String)
-      ' With conversion enabled the incoming Value is not written; the current textbox content is
-      ' reformatted instead.
+      ' With conversion enabled the incoming Value is written and then reformatted.
       If M_UnitconvertDisabled = False Then
         'FUEHRT ZU DOPPELTEN ERGEBNISSEN (DA ALLE TEXTBOXEN NEU GESCHRIEBEN WERDEN, In Unitconvertdisabled vorher True setzen!!!)
+        Me.Textbox.Text = Value
         Call UpdateTextboxWithValue()
 
       Else
@@ -376,9 +376,10 @@ Public Class LabelText
     Next
     If BadFormat = True Then Return "0"
     If loc_result = "" Then Return "0"
-    ' Val always reads '.' as the decimal point and stops at the first character it cannot use.
+    ' Val always reads '.' as the decimal point and stops at the first character it cannot use;
+    ' the result is written with '.' too, whatever the culture.
     Dim i_value As Double = Val(loc_result)
-    Return i_value.ToString
+    Return i_value.ToString(Globalization.CultureInfo.InvariantCulture)
   End Function
   ''' <summary>
   ''' Same filtering as the single-argument overload, then clamps to min and max. Example: "150"
@@ -414,10 +415,10 @@ Public Class LabelText
     Next
     If BadFormat = True Then Return "0"
     If loc_result = "" Then Return "0"
-    If Val(loc_result) > max Then Return max.ToString
-    If Val(loc_result) < min Then Return min.ToString
+    If Val(loc_result) > max Then Return max.ToString(Globalization.CultureInfo.InvariantCulture)
+    If Val(loc_result) < min Then Return min.ToString(Globalization.CultureInfo.InvariantCulture)
     Dim i_value As Double = Val(loc_result)
-    Return i_value.ToString
+    Return i_value.ToString(Globalization.CultureInfo.InvariantCulture)
   End Function
 #End Region
 
