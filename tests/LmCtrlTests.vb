@@ -61,6 +61,11 @@ Public Class LmCtrlTests
         Assert.False(lm.Connect(silent.PortName))
         Assert.Contains("no reply", Log())
         Assert.False(lm.connected)
+        ' a port opened without a device behind it closes without a protocol to end
+        Assert.True(lm.OpenComPort(silent.PortName, True))
+        lm.Disconnect()
+        Assert.False(lm.connected)
+        Assert.False(lm.SyncFromDevice())
     End Sub
 
     <Fact>
@@ -71,6 +76,7 @@ Public Class LmCtrlTests
         For Each model In expected.Keys
             Connected(model)
             Assert.Equal(expected(model), lm.device_type)
+            Assert.True(lm.SyncFromDevice())
             lm.Disconnect()
         Next
         Dim found = lm.DetectValidDevices()
@@ -129,6 +135,7 @@ Public Class LmCtrlTests
     Public Sub SettingsFileLoadsOnlyOntoTheSameProduct()
         Dim path As String = IO.Path.GetTempFileName()
         Try
+            Assert.False(lm.ReadSettingsFromFile(path))
             Connected("12F")
             Assert.True(lm.WriteSettingsToFile(path))
             Dim other = Device("mini10")
@@ -149,11 +156,19 @@ Public Class LmCtrlTests
         Assert.False(wait.wait_event.WaitOne(0))
         wait.AddReplyText("S*01")
         wait.AddReplyText("S*01")
+        Assert.False(wait.MatchWaitString("S"))
         Assert.False(wait.MatchWaitString("SX02"))
         Assert.False(wait.MatchWaitString("SA01FF"))
         Assert.Equal(1, wait.wait_text.Count)
         Assert.True(wait.MatchWaitString("SB01"))
         Assert.True(wait.wait_event.WaitOne(0))
+    End Sub
+
+    <Fact>
+    Public Sub SettersReportFailureOnceTheDeviceIsGone()
+        Dim simulated = Connected("mini10")
+        simulated.Dispose()
+        Assert.Equal(0, lm.SetWorkingMode(eWorkingMode.cont, True))
     End Sub
 
     <Fact>

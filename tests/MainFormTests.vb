@@ -81,6 +81,8 @@ Public Class MainFormTests
         UserClick(form.btn_connect_disconnect)
         Assert.Contains("Cannot connect: no devices to connect to", form.tb_diags.Text)
         Assert.Equal("No connection", form.TB_device_Status.Text)
+        UserClick(form.btn_dev2comp)
+        Assert.False(Lm().SyncFromDevice())
     End Sub
 
     <Fact>
@@ -168,6 +170,19 @@ Public Class MainFormTests
         Assert.Equal(5000, m_devices(0).Value("IOUT_MAX_PULSE_MA"))
         Type(form.smartlbl_max_voltage, "15")
         Assert.Equal(15000, m_devices(0).Value("VOUT_MV"))
+        form.smartlbl_max_voltage.ValueText = "12"
+        Assert.Equal(12000.0, form.smartlbl_max_voltage.Value, 6)
+
+        ' a number typed with a decimal comma on a machine that writes one is cleaned to a dot
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim field As New LabelText With {.IsNumericValue = True}
+            Type(field, "1,5")
+            Assert.Equal("1.5", field.Textbox.Text)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
@@ -203,6 +218,7 @@ Public Class MainFormTests
         UserClick(form.btn_defaults)
         Assert.Equal(1, m_devices(0).Value("PULSE_MODE_ON"))
         Assert.True(form.rb_wm_pulse_mode.Checked)
+        Assert.True(Lm().RestoreFactoryDefaults())
     End Sub
 
     <Fact>
@@ -216,6 +232,8 @@ Public Class MainFormTests
         UserClick(form.rb_wm_continous)
         UserClick(form.btn_comp2dev)
         Assert.Equal(0, m_devices(0).Value("PULSE_MODE_ON"))
+        Assert.True(Lm().SyncToDevice())
+        Assert.True(Lm().SyncFromDevice())
     End Sub
 
     <Fact>

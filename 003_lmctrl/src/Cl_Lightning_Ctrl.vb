@@ -82,6 +82,8 @@ Public Class Cl_Lightning_Ctrl
     Private Const max_diags_lines As Int32 = 1000
     Dim m_diags_busy As Boolean = False
     Dim m_diags_text_buffer As String
+    ' Guards m_diags_text_buffer, which is replaced by each append and each hand-over.
+    Private ReadOnly m_diags_lock As New Object
     Dim thread_diags As Threading.Thread
     Dim m_thread_diags_running As Boolean = False
     Dim m_end_thread_diags As Boolean = False
@@ -153,15 +155,18 @@ Public Class Cl_Lightning_Ctrl
         m_product_type = DetectType()
         ' if not an lightning then risk crashing
         Select Case m_product_type
-            ' Only this case closes the port. In the unknown case below, the port is left open
-            ' while False is returned.
+            ' This case and the unknown case below close the port again and release the timer
+            ' resolution before False is returned.
             Case TypeLightning.none
                 m_comm_port.Close()
+                timeEndPeriod(1)
                 If Not i_silent_mode Then
                     AddDiagText("no reply" & vbCrLf)
                 End If
                 Return False
             Case TypeLightning.unknown
+                m_comm_port.Close()
+                timeEndPeriod(1)
                 If Not i_silent_mode Then
                     AddDiagText("unknown device" & vbCrLf)
                 End If
@@ -212,8 +217,8 @@ Public Class Cl_Lightning_Ctrl
         End If
 
         ' Raises the Windows timer resolution to 1 ms so the 1 to 50 ms sleeps used while polling
-        ' the port last close to their nominal length. Disconnect releases it again with
-        ' timeEndPeriod(1).
+        ' the port last close to their nominal length. Disconnect, a failed open or a port without a
+        ' device releases it again with timeEndPeriod(1).
         timeBeginPeriod(1)
 
 
@@ -251,6 +256,7 @@ Public Class Cl_Lightning_Ctrl
             End If
         Else
             ' open com failed
+            timeEndPeriod(1)
             If Not i_silent_mode Then
                 AddDiagText("open com " & i_comm_name & " failed" & vbCrLf)
             End If
@@ -323,8 +329,8 @@ Public Class Cl_Lightning_Ctrl
             Return
         End If
 
-        ' The protocol is closed while the port is still open.
-        m_protocol.Close()
+        ' The protocol, if one was created, is closed while the port is still open.
+        If Not m_protocol Is Nothing Then m_protocol.Close()
         timeEndPeriod(1)
 
         Try
@@ -372,9 +378,9 @@ Public Class Cl_Lightning_Ctrl
 
         If IO.File.Exists(i_file_path) Then
             ' lm_data is created only inside Connect, so loading a file requires a prior Connect
-            ' that got past opening the port. The file's product_code must equal the connected
-            ' device's code, or nothing is applied.
-            If Not ini.OpenFile(i_file_path, lm_data.ini_device_code, lm_data.ini_version) Then
+            ' that got past opening the port; without one False is returned. The file's
+            ' product_code must equal the connected device's code, or nothing is applied.
+            If lm_data Is Nothing OrElse Not ini.OpenFile(i_file_path, lm_data.ini_device_code, lm_data.ini_version) Then
                 success = False
             End If
 
@@ -468,7 +474,7 @@ Public Class Cl_Lightning_Ctrl
         Dim value_int As Int32
         ' The sections and keys written here are the ones ReadSettingsFromFile reads. A key added
         ' or renamed in one place has to be changed in the other.
-        If Not ini.CreateFile(i_file_path, lm_data.ini_device_code, lm_data.ini_version) Then success = False
+        If lm_data Is Nothing OrElse Not ini.CreateFile(i_file_path, lm_data.ini_device_code, lm_data.ini_version) Then success = False
 
         If success Then
             ' save device details
@@ -534,7 +540,7 @@ Public Class Cl_Lightning_Ctrl
             ini.AddKeyInt("SHUTTER_MODE", value_int)
         End If
 
-        ini.FinishCreateFile()
+        If success Then ini.FinishCreateFile()
 
         If Not success Then
             AddDiagText(vbCrLf & "Error: Failed to write settings file." & vbCrLf)
@@ -559,7 +565,7 @@ Public Class Cl_Lightning_Ctrl
     Friend Sub AddDiagText(ByRef i_text As String, Optional ByVal i_diags_level As enum_diags_level = enum_diags_level.standard)
         If m_diags_text_buffer Is Nothing Then m_diags_text_buffer = ""
 
-        SyncLock m_diags_text_buffer
+        SyncLock m_diags_lock
             ' The enum runs high = 0, standard = 1, low = 2, so text is kept when its level is at
             ' or below the configured one. With the default standard level, high and standard text
             ' is buffered and low text is dropped. Setting low keeps everything, and setting high
@@ -580,7 +586,6 @@ Public Class Cl_Lightning_Ctrl
     ''' </summary>
     ''' <remarks></remarks>
     Sub UpdateDiags()
-        Dim sync_target As String
         Dim length_to_show As Int32
         If m_diags_text_buffer Is Nothing Then m_diags_text_buffer = ""
         If HandleAddDiagsText Is Nothing Then
@@ -595,8 +600,7 @@ Public Class Cl_Lightning_Ctrl
             ' controls.
             While Not m_end_thread_diags
                 Threading.Thread.Sleep(10)
-                sync_target = m_diags_text_buffer
-                SyncLock sync_target
+                SyncLock m_diags_lock
                     ' only process the amount of text that is 
                     ' now in the buffer
                     length_to_show = m_diags_text_buffer.Length
@@ -769,7 +773,7 @@ Public Class Cl_Lightning_Ctrl
         Dim number_of_bytes_read As Int32 = 0
 
         ' Each setter returns 1 only when the port is open and the protocol accepted the command.
-        ' The running total counts accepted sends, at most 10 here.
+        ' The running total counts accepted sends, at most 10 here; True means at least one.
         number_of_bytes_read = number_of_bytes_read + Me.SetIoutContPct(lm_data.cont_current_pct, True)
         number_of_bytes_read = number_of_bytes_read + Me.SetIoutPulsePct(lm_data.pulse_current_pct, True)
 
@@ -798,14 +802,20 @@ Public Class Cl_Lightning_Ctrl
             number_of_bytes_read = number_of_bytes_read + Me.SetUsePotentiometer(True, True)
         End If
 
+        Return number_of_bytes_read > 0
     End Function
 
+    ''' <summary>
+    ''' True when the device answered; False when it did not or no device is connected.
+    ''' </summary>
     Public Function RestoreFactoryDefaults() As Boolean
-        m_protocol.SendCommand_RestoreFactorySettings()
+        If Not m_comm_port.IsOpen Then Return False
+        Return m_protocol.SendCommand_RestoreFactorySettings() = 1
     End Function
 
     Public Function RetreiveAllData(ByVal i_also_settings As Boolean) As Boolean
-        m_protocol.SendCommand_RetreiveAllData(True)
+        If Not m_comm_port.IsOpen Then Return False
+        Return m_protocol.SendCommand_RetreiveAllData(i_also_settings) = 1
     End Function
 
     Public Function GetContinuousCurrentLimitMa(ByVal i_synchronise_to_device As Boolean) As Int32
@@ -832,7 +842,7 @@ Public Class Cl_Lightning_Ctrl
         ' With i_synchronise_to_device False, or when the port is closed, the function ends
         ' without an explicit value and so returns 0. The other setters behave the same way.
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetContinuousCurrentLimitMa(i_current_limit_ma) Then
+            If m_protocol.SendCommand_SetContinuousCurrentLimitMa(i_current_limit_ma) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -860,7 +870,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetPulseCurrentLimitMa(i_current_limit_ma) Then
+            If m_protocol.SendCommand_SetPulseCurrentLimitMa(i_current_limit_ma) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -888,7 +898,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetVBufferMv(i_voltage_mv) Then
+            If m_protocol.SendCommand_SetVBufferMv(i_voltage_mv) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -916,7 +926,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetIoutContPct(i_out_pct) Then
+            If m_protocol.SendCommand_SetIoutContPct(i_out_pct) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -944,7 +954,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetIoutPulsePct(i_out_pct) Then
+            If m_protocol.SendCommand_SetIoutPulsePct(i_out_pct) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -983,7 +993,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetPulsemode(lm_data.pulse_mode_on) Then
+            If m_protocol.SendCommand_SetPulsemode(lm_data.pulse_mode_on) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -1019,7 +1029,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetTriggerMode(lm_data.trigger_from_cam) Then
+            If m_protocol.SendCommand_SetTriggerMode(lm_data.trigger_from_cam) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -1047,7 +1057,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetPulseDurationUs(i_duration_us) Then
+            If m_protocol.SendCommand_SetPulseDurationUs(i_duration_us) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -1075,7 +1085,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetCooldownDurationUs(i_duration_us) Then
+            If m_protocol.SendCommand_SetCooldownDurationUs(i_duration_us) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -1103,7 +1113,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetPrePulseDelayUs(i_duration_us) Then
+            If m_protocol.SendCommand_SetPrePulseDelayUs(i_duration_us) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -1141,7 +1151,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetUsePotentiometer(lm_data.use_pot) Then
+            If m_protocol.SendCommand_SetUsePotentiometer(lm_data.use_pot) = 1 Then
                 Return 1
             Else
                 Return 0
@@ -1177,7 +1187,7 @@ Public Class Cl_Lightning_Ctrl
         If Not m_comm_port.IsOpen Then Return 0
 
         If i_synchronise_to_device Then
-            If m_protocol.SendCommand_SetShutterMode(lm_data.shutter_mode_on) Then
+            If m_protocol.SendCommand_SetShutterMode(lm_data.shutter_mode_on) = 1 Then
                 Return 1
             Else
                 Return 0

@@ -49,10 +49,11 @@ Public Class cl_base_prot_lm
             For i = 0 To wait_text.Count - 1
                 Dim tmp_str As String = CType(wait_text(i), String)
 
-                Dim is_match As Boolean = True
+                ' A reply shorter than the pattern cannot match it.
+                Dim is_match As Boolean = i_reply.Length >= tmp_str.Length
 
                 Dim j As Integer
-                If i_reply.Length >= tmp_str.Length Then
+                If is_match Then
                     For j = 0 To tmp_str.Length - 1
                         If (tmp_str.Substring(j, 1) <> i_reply.Substring(j, 1)) Then
                             If Not (tmp_str.Substring(j, 1) = "*") Then
@@ -269,7 +270,7 @@ Public Class cl_base_prot_lm
         my_base.stats.AddSample(handle.timer.Elapsed())
         If rval = True Then
         Else
-            SyncLock (handle.wait_text)
+            SyncLock (handle)
                 If (handle.wait_text.Count > 0) Then
                     msg = "WaitReply timeout (" & handle.timer.Elapsed().ToString & "ms) waiting for: "
                     For i = 0 To handle.wait_text.Count - 1

@@ -2,7 +2,7 @@ Imports Microsoft.VisualBasic.ControlChars
 
 ''' <summary>
 ''' Driver for the LM10 text protocol. Setters return -1 if the command could not be posted, 1 if
-''' the expected reply arrived and 0 if it did not.
+''' the expected reply arrived and 0 if it did not. The wait slot is released in every case.
 ''' </summary>
 Public Class Cl_prot_lm10
     Inherits cl_base_prot_lm
@@ -144,7 +144,7 @@ Public Class Cl_prot_lm10
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "defaults restored")
 
-        If Not PostCommand("DEFAULTS") Then Return -1
+        If Not PostCommand("DEFAULTS") Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_RestoreFactorySettings = 1
@@ -165,8 +165,8 @@ Public Class Cl_prot_lm10
         mycmd &= "PRINT" & CR
 
         ' Matched by the "ver= " branch in HandleMessage, which finds the key anywhere in the
-        ' line.
-        myWaitItem.AddReplyText(" Lightning mini 10, ver= ")
+        ' line. The pattern is the start that the mini 10 and the mini 10-2 banner share.
+        myWaitItem.AddReplyText(" Lightning mini 10")
         myWaitItem.AddReplyText("IOUT_MAX_CONT_MA=")
         myWaitItem.AddReplyText("IOUT_MAX_PULSE_MA=")
         myWaitItem.AddReplyText("VOUT_MV=")
@@ -184,7 +184,7 @@ Public Class Cl_prot_lm10
             myWaitItem.AddReplyText("TRIG_FROM_CAM=")
         End If
 
-        If Not PostCommand(mycmd) Then Return -1
+        If Not PostCommand(mycmd) Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_RetreiveAllData = 1
@@ -200,7 +200,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetContinuousCurrentLimitMa(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "IOUT_MAX_CONT_MA=")
-        If PostCommand("SETVAR IOUT_MAX_CONT_MA " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR IOUT_MAX_CONT_MA " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetContinuousCurrentLimitMa = 1
@@ -213,7 +213,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetPulseCurrentLimitMa(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "IOUT_MAX_PULSE_MA=")
-        If PostCommand("SETVAR IOUT_MAX_PULSE_MA " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR IOUT_MAX_PULSE_MA " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetPulseCurrentLimitMa = 1
@@ -226,7 +226,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetVBufferMv(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "VOUT_MV=")
-        If PostCommand("SETVAR VOUT_MV " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR VOUT_MV " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetVBufferMv = 1
@@ -239,7 +239,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetIoutContPct(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "IOUT_CONT_PCT=")
-        If PostCommand("SETVAR IOUT_CONT_PCT " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR IOUT_CONT_PCT " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetIoutContPct = 1
@@ -252,7 +252,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetIoutPulsePct(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "IOUT_PULSE_PCT=")
-        If PostCommand("SETVAR IOUT_PULSE_PCT " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR IOUT_PULSE_PCT " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetIoutPulsePct = 1
@@ -265,7 +265,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetPulsemode(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "PULSE_MODE_ON=")
-        If PostCommand("SETVAR PULSE_MODE_ON " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR PULSE_MODE_ON " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetPulsemode = 1
@@ -278,7 +278,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetTriggerMode(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "TRIG_FROM_CAM=")
-        PostCommand("SETVAR TRIG_FROM_CAM " & i_set_value.ToString())
+        If PostCommand("SETVAR TRIG_FROM_CAM " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetTriggerMode = 1
@@ -291,7 +291,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetPulseDurationUs(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "PULSE_DURATION_US=")
-        If PostCommand("SETVAR PULSE_DURATION_US " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR PULSE_DURATION_US " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetPulseDurationUs = 1
@@ -304,7 +304,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetPrePulseDelayUs(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "PULSE_DELAY_US=")
-        If PostCommand("SETVAR PULSE_DELAY_US " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR PULSE_DELAY_US " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetPrePulseDelayUs = 1
@@ -317,7 +317,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetCooldownDurationUs(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "COOLDOWN_TIME_US=")
-        If PostCommand("SETVAR COOLDOWN_TIME_US " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR COOLDOWN_TIME_US " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetCooldownDurationUs = 1
@@ -330,7 +330,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetShutterMode(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "SHUTTER_MODE=")
-        If PostCommand("SETVAR SHUTTER_MODE " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR SHUTTER_MODE " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetShutterMode = 1
@@ -343,7 +343,7 @@ Public Class Cl_prot_lm10
     Public Overrides Function SendCommand_SetUsePotentiometer(ByVal i_set_value As Integer) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
         Call ClaimWaitHandle(myWaitItem, "USE_POTMETER=")
-        If PostCommand("SETVAR USE_POTMETER " & i_set_value.ToString()) = False Then Return -1
+        If PostCommand("SETVAR USE_POTMETER " & i_set_value.ToString()) = False Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_SetUsePotentiometer = 1
