@@ -1202,6 +1202,8 @@ Public Class Cl_Lightning_Ctrl
         If i_synchronise_to_device Then
             If Not m_comm_port.IsOpen Then Return 0
 
+            ' The device reports the minimum pulse voltage in answer to a pulse current setting,
+            ' not to PRINT, so the stored pulse current is sent again unchanged.
             m_protocol.SendCommand_SetIoutPulsePct(lm_data.pulse_current_pct)
         End If
 
