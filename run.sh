@@ -31,7 +31,7 @@ with_devices() {
 
 case "${1:-}" in
   test) dotnet test -nologo --no-build Lightning.slnx ;;
-  start) shift; with_devices mono 002_Lightningminiconfig/src/bin/Debug/net48/Lightningminiconfig.exe "$@" ;;
+  start) shift; with_devices mono Lightning_mini_config/bin/Debug/net48/Lightningminiconfig.exe "$@" ;;
   example) with_devices mono examples/bin/Debug/net48/example.exe ;;
   *) echo "usage: bash run.sh test | start [args...] | example" >&2; exit 2 ;;
 esac

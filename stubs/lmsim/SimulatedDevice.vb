@@ -1,6 +1,6 @@
 ' Stand-in for a Lightning lamp driver (no device here): one simulated device, served on a
 ' pseudo-terminal in raw mode that is linked as /dev/ttyUSB<n>, so that the serial port code of
-' 003_lmctrl talks to it as to a real port. It speaks the text protocol that
+' lm_ctrl talks to it as to a real port. It speaks the text protocol that
 ' Cl_Lightning_Ctrl.DetectType and the protocol classes expect:
 '  - commands end in CR (LF is ignored); each reply line ends in CR LF.
 '  - PRINT, in any case: " <model>, ver= <version>", "SysStatus=<status>", KEY=value for each of
