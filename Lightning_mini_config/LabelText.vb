@@ -470,10 +470,10 @@ Public Class LabelText
     ''' Only marks a pending change; ValueChanged is raised later on Enter or focus loss, not on
     ''' every keystroke.
     ''' </summary>
-    Private Sub TB_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Textbox.TextChanged
+    Private Sub TB_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Textbox.TextChanged
         M_ValueChanged = True
     End Sub
-    Private Sub Textbox_PossbibleEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Textbox.KeyDown
+    Private Sub Textbox_PossibleEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Textbox.KeyDown
         If e.KeyData = Keys.Enter Then
             Call UpdateTextboxWithValue()
             ' Clearing the flag after raising means one edit is reported once, even when Enter is

@@ -292,12 +292,12 @@ Public Class frm_main
     ''' assignments made in UpdateGui do not fire it. Checked already holds the new state when Click
     ''' runs. The other radio and checkbox handlers below work the same way.
     ''' </summary>
-    Private Sub cb_enable_expert_mode_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_enable_expert_mode.Click
+    Private Sub cb_enable_expert_mode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_enable_expert_mode.Click
         'redraw gui
         UpdateGui()
     End Sub
 
-    Private Sub rb_wm_pulse_mode_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb_wm_continous.Click, rb_wm_pulse_mode.Click
+    Private Sub rb_wm_pulse_mode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb_wm_continous.Click, rb_wm_pulse_mode.Click
         'update the lightning driver or pulse generator
         If sender Is rb_wm_continous Then
             lm.SetWorkingMode(lm_ctrl.eWorkingMode.e_WorkingMode_Continuous, mAutoSync)
@@ -309,7 +309,7 @@ Public Class frm_main
         UpdateGui()
     End Sub
 
-    Private Sub rb_wm_Trigger_mode_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_trigger_from_enable.Click, rb_trigger_from_cam.Click
+    Private Sub rb_wm_Trigger_mode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_trigger_from_enable.Click, rb_trigger_from_cam.Click
         'update the lightning driver or pulse generator
         If sender Is RB_trigger_from_enable Then
             lm.SetTriggerMode(lm_ctrl.eTriggerMode.e_TriggerMode_enable_input, mAutoSync)
@@ -321,7 +321,7 @@ Public Class frm_main
     End Sub
 
 
-    Private Sub rb_shutter_mode_off_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb_shutter_mode_off.Click, rb_shutter_mode_on.Click
+    Private Sub rb_shutter_mode_off_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb_shutter_mode_off.Click, rb_shutter_mode_on.Click
         'update the lightning driver or pulse generator
 
         'update the settings
@@ -374,7 +374,7 @@ Public Class frm_main
 
     End Sub
 
-    Private Sub cb_use_pulse_delay_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_use_pulse_delay.Click
+    Private Sub cb_use_pulse_delay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_use_pulse_delay.Click
 
         'this box is unchecked, so the value must be set to 0
         If cb_use_pulse_delay.Checked = False Then
@@ -388,7 +388,7 @@ Public Class frm_main
         UpdateGui()
     End Sub
 
-    Private Sub cb_use_pot_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_use_pot.Click
+    Private Sub cb_use_pot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_use_pot.Click
         If cb_use_pot.Checked = True Then
             'tell the driver, that we want to change the pot setting
             lm.SetUsePotentiometer(True, mAutoSync)
@@ -444,7 +444,7 @@ Public Class frm_main
     ''' The percentage goes to the continuous or pulse setting, depending on the device's current
     ''' working mode.
     ''' </summary>
-    Private Sub SmebCurrentPctChanged(ByVal sender As Object) Handles smartlbl_current_pct.ValueChanged
+    Private Sub smartlbl_current_pct_ValueChanged(ByVal sender As Object) Handles smartlbl_current_pct.ValueChanged
         'handle the values, that the new value is different from the one stored in the device
 
         If lm.GetWorkingMode(False) = lm_ctrl.eWorkingMode.e_WorkingMode_Continuous Then
@@ -620,7 +620,7 @@ Public Class frm_main
     ''' The dialog reopens until the write succeeds or the user cancels. The last chosen path is
     ''' offered again.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_comp2storage.Click
+    Private Sub btn_comp2storage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_comp2storage.Click
         Dim b_done As Boolean = False
         Dim i_result As DialogResult
 
@@ -663,7 +663,7 @@ Public Class frm_main
     ''' The dialog reopens until the read succeeds or the user cancels. With auto sync off, the
     ''' loaded settings stay in lm until sent with the "----&gt;" button.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_storage2comp.Click
+    Private Sub btn_storage2comp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_storage2comp.Click
 
         Dim b_done As Boolean = False
         Dim i_result As DialogResult
