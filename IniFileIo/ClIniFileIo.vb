@@ -185,13 +185,12 @@ Public Class ClIniFileIo
         While Me.m_ini_file.Peek <> -1
             str = Me.m_ini_file.ReadLine()
             str = str.ToUpper()
-            str = str.ToUpper()
             ' A line counts as a header if it holds "[" anywhere with a "]" after it; the name is the
             ' text between the first "[" and the first "]", compared in upper case.
             section_begin_index = str.IndexOf("[")
             If section_begin_index <> -1 AndAlso str.IndexOf("]") > section_begin_index Then
                 section_begin_index = section_begin_index + 1
-                section_end_index = str.ToUpper.IndexOf("]")
+                section_end_index = str.IndexOf("]")
                 section_len = section_end_index - section_begin_index
                 section_name = str.Substring(section_begin_index, section_len)
                 If section_name.Equals(i_section) Then
@@ -252,11 +251,10 @@ Public Class ClIniFileIo
         While Me.m_ini_file.Peek <> -1
             str = Me.m_ini_file.ReadLine()
             str = str.ToUpper()
-            str = str.ToUpper()
             section_begin_index = str.IndexOf("[")
             If section_begin_index <> -1 AndAlso str.IndexOf("]") > section_begin_index Then
                 section_begin_index = section_begin_index + 1
-                section_end_index = str.ToUpper.IndexOf("]")
+                section_end_index = str.IndexOf("]")
                 section_len = section_end_index - section_begin_index
                 section_name = str.Substring(section_begin_index, section_len)
                 If section_name.Equals(i_section) Then

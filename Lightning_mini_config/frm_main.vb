@@ -58,7 +58,6 @@ Public Class frm_main
             gbx_limit_settings.Enabled = True
             gbx_pulse_mode_type.Enabled = lm.options.has_shutter_mode
             gbx_set_current_pct.Enabled = True
-            gbx_set_current_pct.Enabled = True
             gbx_working_mode.Enabled = True
             cb_use_pot.Enabled = lm.options.has_potentiometer
 
@@ -191,7 +190,6 @@ Public Class frm_main
             gb_trig_source.Enabled = False
             gbx_limit_settings.Enabled = False
             gbx_pulse_mode_type.Enabled = False
-            gbx_set_current_pct.Enabled = False
             gbx_set_current_pct.Enabled = False
             gbx_working_mode.Enabled = False
 
