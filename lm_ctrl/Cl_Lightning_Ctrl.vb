@@ -644,8 +644,7 @@ Public Class Cl_Lightning_Ctrl
         Dim read_result As Int32 = 0
         Dim returned_txt As String = ""
 
-        Dim echo_command As String = Chr(13) + Chr(13) + Chr(13)
-        Dim status_command As String = "print" + Chr(13)
+        Dim status_command As String = "print" + vbCr
         Threading.Thread.Sleep(100)
 
         ' Any bytes left from an earlier session are discarded, so only the reply to "print" is
@@ -734,8 +733,8 @@ Public Class Cl_Lightning_Ctrl
                 cvt_string = New String(System.Text.Encoding.ASCII.GetChars(raw_bytes))
                 ' LF is dropped and CR is never added to o_message, so o_message holds only the
                 ' printable text of the reply.
-                If cvt_string.Substring(0, 1) = Chr(10) Then
-                ElseIf cvt_string.Substring(0, 1) = Chr(13) Then
+                If cvt_string.Substring(0, 1) = vbLf Then
+                ElseIf cvt_string.Substring(0, 1) = vbCr Then
                     If pc_to_lm_echo_string.Length > 0 Then
                         Return bytes_read
                     End If
@@ -770,39 +769,39 @@ Public Class Cl_Lightning_Ctrl
     End Function
 
     Public Function SyncToDevice() As Boolean
-        Dim number_of_bytes_read As Int32 = 0
+        Dim accepted_sends As Int32 = 0
 
         ' Each setter returns 1 only when the port is open and the protocol accepted the command.
         ' The running total counts accepted sends, at most 10 here; True means at least one.
-        number_of_bytes_read = number_of_bytes_read + Me.SetIoutContPct(lm_data.cont_current_pct, True)
-        number_of_bytes_read = number_of_bytes_read + Me.SetIoutPulsePct(lm_data.pulse_current_pct, True)
+        accepted_sends = accepted_sends + Me.SetIoutContPct(lm_data.cont_current_pct, True)
+        accepted_sends = accepted_sends + Me.SetIoutPulsePct(lm_data.pulse_current_pct, True)
 
-        number_of_bytes_read = number_of_bytes_read + Me.SetPrePulseDelayUs(lm_data.pre_pulse_delay_us, True)
-        number_of_bytes_read = number_of_bytes_read + Me.SetPulseDurationUs(lm_data.pulse_duration_us, True)
-        number_of_bytes_read = number_of_bytes_read + Me.SetCooldownDurationUs(lm_data.cooldown_duration_us, True)
-        number_of_bytes_read = number_of_bytes_read + Me.SetContinuousCurrentLimitMa(lm_data.max_cont_current_ma, True)
-        number_of_bytes_read = number_of_bytes_read + Me.SetPulseCurrentLimitMa(lm_data.max_pulse_current_ma, True)
-        number_of_bytes_read = number_of_bytes_read + Me.SetVBufferMv(lm_data.output_voltage_mv, True)
+        accepted_sends = accepted_sends + Me.SetPrePulseDelayUs(lm_data.pre_pulse_delay_us, True)
+        accepted_sends = accepted_sends + Me.SetPulseDurationUs(lm_data.pulse_duration_us, True)
+        accepted_sends = accepted_sends + Me.SetCooldownDurationUs(lm_data.cooldown_duration_us, True)
+        accepted_sends = accepted_sends + Me.SetContinuousCurrentLimitMa(lm_data.max_cont_current_ma, True)
+        accepted_sends = accepted_sends + Me.SetPulseCurrentLimitMa(lm_data.max_pulse_current_ma, True)
+        accepted_sends = accepted_sends + Me.SetVBufferMv(lm_data.output_voltage_mv, True)
 
         If lm_data.pulse_mode_on = 0 Then
-            number_of_bytes_read = number_of_bytes_read + Me.SetWorkingMode(eWorkingMode.cont, True)
+            accepted_sends = accepted_sends + Me.SetWorkingMode(eWorkingMode.cont, True)
         Else
-            number_of_bytes_read = number_of_bytes_read + Me.SetWorkingMode(eWorkingMode.pulse, True)
+            accepted_sends = accepted_sends + Me.SetWorkingMode(eWorkingMode.pulse, True)
         End If
 
         If lm_data.trigger_from_cam = 0 Then
-            number_of_bytes_read = number_of_bytes_read + Me.SetTriggerMode(eTriggerMode.FromEnable, True)
+            accepted_sends = accepted_sends + Me.SetTriggerMode(eTriggerMode.FromEnable, True)
         Else
-            number_of_bytes_read = number_of_bytes_read + Me.SetTriggerMode(eTriggerMode.FromCamExposure, True)
+            accepted_sends = accepted_sends + Me.SetTriggerMode(eTriggerMode.FromCamExposure, True)
         End If
 
         If lm_data.use_pot = 0 Then
-            number_of_bytes_read = number_of_bytes_read + Me.SetUsePotentiometer(False, True)
+            accepted_sends = accepted_sends + Me.SetUsePotentiometer(False, True)
         Else
-            number_of_bytes_read = number_of_bytes_read + Me.SetUsePotentiometer(True, True)
+            accepted_sends = accepted_sends + Me.SetUsePotentiometer(True, True)
         End If
 
-        Return number_of_bytes_read > 0
+        Return accepted_sends > 0
     End Function
 
     ''' <summary>
