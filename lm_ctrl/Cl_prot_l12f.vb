@@ -37,7 +37,6 @@ Public Class Cl_prot_l12f
     ' Purpose: This routine parses incoming response messages from the device
     '===========================================================================
     Public Overrides Sub HandleMessage(ByVal i_msg As String)
-        Dim b_is_handled As Boolean = False
         Dim pos_of As Integer
 
         ' 081021 add time stamp to log file entry
@@ -156,15 +155,12 @@ Public Class Cl_prot_l12f
     End Function
     '===========================================================================
     Public Overrides Function SendCommand_RetreiveAllData(ByVal i_also_settings As Boolean) As Integer
-        Dim s_command As String = ""
         Dim retval As Integer
         Dim wi As ClWaitItem = Nothing
 
         ' Claimed without a reply text. The expected PRINT lines are added below, before the
         ' command is posted.
         ClaimWaitHandle(wi)
-        ' Retreive all control data and all settings
-        s_command &= "PRINT" & vbCr
         ' This must match the 12F banner exactly, including the leading space and model name.
         ' SysStatus= and USE_POTMETER= are parsed by HandleMessage but are not listed here.
         wi.AddReplyText(" Lightning 12F, ver= ")
@@ -180,7 +176,7 @@ Public Class Cl_prot_l12f
         wi.AddReplyText("SHUTTER_MODE=")
         wi.AddReplyText("TRIG_FROM_CAM=")
         ' This command string ends in CR itself, while the setters pass bare text.
-        PostCommand(s_command)
+        PostCommand("PRINT" & vbCr)
 
         ' Returns 1 if WaitReply succeeds, else 0. The wait item is released either way.
         If WaitReply(wi) Then

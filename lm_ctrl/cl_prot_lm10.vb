@@ -37,10 +37,8 @@ Public Class Cl_prot_lm10
     ''' other key must start the line.
     ''' </summary>
     Public Overrides Sub HandleMessage(ByVal i_msg As String)
-        Dim must_ignore As Boolean
         Dim pos As Integer
         Dim pot_val As String
-        must_ignore = False
 
         my_base.AddDiagText(DateTime.Now.Millisecond & ": recvd: " & i_msg & CRLF, Cl_Lightning_Ctrl.enum_diags_level.low)
 
@@ -159,10 +157,7 @@ Public Class Cl_prot_lm10
     ''' </summary>
     Public Overrides Function SendCommand_RetreiveAllData(ByVal i_also_settings As Boolean) As Integer
         Dim myWaitItem As cl_base_prot_lm.ClWaitItem = Nothing
-        Dim mycmd As String = ""
         Call ClaimWaitHandle(myWaitItem)
-
-        mycmd &= "PRINT" & CR
 
         ' Matched by the "ver= " branch in HandleMessage, which finds the key anywhere in the
         ' line. The pattern is the start that the mini 10 and the mini 10-2 banner share.
@@ -184,7 +179,7 @@ Public Class Cl_prot_lm10
             myWaitItem.AddReplyText("TRIG_FROM_CAM=")
         End If
 
-        If Not PostCommand(mycmd) Then myWaitItem.Release() : Return -1
+        If Not PostCommand("PRINT" & CR) Then myWaitItem.Release() : Return -1
 
         If WaitReply(myWaitItem) Then
             SendCommand_RetreiveAllData = 1
