@@ -331,31 +331,31 @@ Public Class Class_UnitConversion
 
 
     ''' <summary>
-    ''' Maps -12 to 0 and rises by 1 for every 3 of exponent, up to 12 mapping to 8. Any other
-    ''' exponent also returns 0, the default Integer, just like -12.
+    ''' Maps -12 to pico and rises one unit for every 3 of exponent, up to 12 mapping to tera. Any
+    ''' other exponent returns 0, the default Integer, which is pico too.
     ''' </summary>
     Public Function UnitFromExponent(ByVal i_exponent As Integer) As Integer
         ' gibt die MultiplyUnit für den Exponentenwert  zurück
 
         Select Case i_exponent
             Case -12
-                Return 0
+                Return MultiplyUnit.pico
             Case -9
-                Return 1
+                Return MultiplyUnit.nano
             Case -6
-                Return 2
+                Return MultiplyUnit.micro
             Case -3
-                Return 3
+                Return MultiplyUnit.milli
             Case 0
-                Return 4
+                Return MultiplyUnit.none
             Case 3
-                Return 5
+                Return MultiplyUnit.kilo
             Case 6
-                Return 6
+                Return MultiplyUnit.mega
             Case 9
-                Return 7
+                Return MultiplyUnit.giga
             Case 12
-                Return 8
+                Return MultiplyUnit.tera
         End Select
 
     End Function
